@@ -352,7 +352,7 @@ Public Class Form2
         Dim dt As DateTime = DateTime.Now
         ' The name has one-second resolution. A second run in the same second reuses the folder,
         ' because CreateDirectory does not fail when it already exists.
-        save_folder = DPpath & "\" & "triming-" & dt.ToString("yyyyMMdd-HHmmss")
+        save_folder = DPpath & "/" & "triming-" & dt.ToString("yyyyMMdd-HHmmss")
         MakeDir(save_folder)
         Label2.Visible = True
         Me.Refresh()
@@ -363,12 +363,12 @@ Public Class Form2
             ' k starts at 1 because row 0 is the whole page. The output is 001.jpg, 002.jpg and so
             ' on for each area, and 000.jpg for the grayed page.
             Do While pos(k, 0) <> 0
-                Dim saveto = save_folder & "\" & String.Format("{0:D3}", k) & ".jpg"
+                Dim saveto = save_folder & "/" & String.Format("{0:D3}", k) & ".jpg"
                 CutOutPic(files(0), pos(k, 1), pos(k, 2), pos(k, 3), pos(k, 4), saveto)
                 k += 1
             Loop
             '切り取った結果を表現した画像を作成(グレーアウト)
-            Dim GrayImg = save_folder & "\" & String.Format("{0:D3}", 0) & ".jpg"
+            Dim GrayImg = save_folder & "/" & String.Format("{0:D3}", 0) & ".jpg"
             GrayMask(files(0), GrayImg)
 
 
