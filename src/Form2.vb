@@ -115,6 +115,7 @@ Public Class Form2
             Dim tempTouan_files As String()
             Dim tempTouan_file As String
             tempTouan_files = System.IO.Directory.GetFiles(TouanOriginalPath, "*")
+            Array.Sort(tempTouan_files)
 
             '全部のファイルを一時ファイルに保存するので、時間がかかることをユーザーに知らせる
             MsgBox("画像の読み込みが終わるまでしばらくお待ちください。")
@@ -126,7 +127,7 @@ Public Class Form2
                 If ext = ".jpg" Or ext = ".png" Or ext = ".bmp" Or ext = ".gif" Then
                     ' The four-digit numbers give the temp files names that sort in reading order,
                     ' 0001, 0002 and so on.
-                    temp_file_name = TempPath & "\" & String.Format("{0:D4}", counter) 'ファイルの並び順を序数に変換
+                    temp_file_name = TempPath & "/" & String.Format("{0:D4}", counter) 'ファイルの並び順を序数に変換
                     SaveImageTo(tempTouan_file, temp_file_name)
                     counter = counter + 1
                 End If
@@ -348,6 +349,7 @@ Public Class Form2
         'フォルダをつくる
 
         Dim files As String() = Directory.GetFiles(TempPath, "*")
+        Array.Sort(files)
 
         Dim dt As DateTime = DateTime.Now
         ' The name has one-second resolution. A second run in the same second reuses the folder,
@@ -377,7 +379,7 @@ Public Class Form2
             'フォルダ格納用のフォルダエリアを作る
             Dim k = 1
             Do While pos(k, 0) <> 0
-                Directory.CreateDirectory(save_folder & "\" & String.Format("{0:D3}", k))
+                Directory.CreateDirectory(save_folder & "/" & String.Format("{0:D3}", k))
                 k += 1
             Loop
 
@@ -388,16 +390,16 @@ Public Class Form2
                 l += 1
                 k = 1
                 Do While pos(k, 0) <> 0
-                    Dim saveto = save_folder & "\" & String.Format("{0:D3}", k) & "\" & String.Format("{0:D4}", l) & ".jpg"
+                    Dim saveto = save_folder & "/" & String.Format("{0:D3}", k) & "/" & String.Format("{0:D4}", l) & ".jpg"
                     CutOutPic(tmp_files, pos(k, 1), pos(k, 2), pos(k, 3), pos(k, 4), saveto)
                     k += 1
                 Loop
             Next
 
             'フォルダを0番目に作る(切り取った結果を表現した画像を保存するため)
-            MakeDir(save_folder & "\" & String.Format("{0:D3}", 0))
+            MakeDir(save_folder & "/" & String.Format("{0:D3}", 0))
             For k = 1 To l
-                Dim GrayImg = save_folder & "\" & String.Format("{0:D3}", 0) & "\" & String.Format("{0:D4}", k) & ".jpg"
+                Dim GrayImg = save_folder & "/" & String.Format("{0:D3}", 0) & "/" & String.Format("{0:D4}", k) & ".jpg"
                 GrayMask(files(k - 1), GrayImg)
             Next
 
