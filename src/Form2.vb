@@ -96,6 +96,7 @@ Public Class Form2
     End Sub
 
     Sub MeClosing() Handles MyBase.Closed 'ユーザーが全てを切り取り終えSave画像をDPにコピー、tempフォルダを空に
+        If img IsNot Nothing Then img.Dispose()
         Directory.Delete(TempPath, True)
     End Sub
 
@@ -220,6 +221,7 @@ Public Class Form2
 
         '後始末
         g.Dispose()
+        p.Dispose()
 
     End Sub
     '============================================================================================================================
@@ -246,11 +248,12 @@ Public Class Form2
         Dim bmp As Bitmap
         bmp = New Bitmap(filepath)
 
-        Dim OnPicBox2 As New Bitmap(PictureBox2.Width, PictureBox2.Height) 'ピクチャーボックスのサイズの配列を用意
+        Dim OnPicBox2 As Bitmap
 
         Dim rectCut As New Rectangle(x, y, w, h)
         ' Clone throws if the rectangle reaches outside the bitmap.
         OnPicBox2 = bmp.Clone(rectCut, bmp.PixelFormat)
+        If PictureBox2.Image IsNot Nothing Then PictureBox2.Image.Dispose()
         PictureBox2.Image = OnPicBox2
         PictureBox2.SizeMode = PictureBoxSizeMode.Zoom
 
@@ -296,8 +299,10 @@ Public Class Form2
         Dim OnImgfilename As String = temp_file_name
         Dim OX As Integer 'フィットさせた状態の横の長さ
         Dim OY As Integer 'フィットさせた状態の縦の長さ
-        OX = Image.FromFile(OnImgfilename).Width
-        OY = Image.FromFile(OnImgfilename).Height
+        Using OnImg As Image = Image.FromFile(OnImgfilename)
+            OX = OnImg.Width
+            OY = OnImg.Height
+        End Using
         'Image側の縦何画素横何画素かを取得
         Dim OnImg_ratio As Double
         OnImg_ratio = OX / OY
