@@ -140,7 +140,7 @@ Public Class Form2
             PictureBox1.ImageLocation = temp_file_name
 
             '二番目の操作: Imageにファイルを読み込ませておく
-            img = Image.FromFile(temp_file_name)
+            If temp_file_name <> "" Then img = Image.FromFile(temp_file_name)
 
             Label1.Text = TouanOriginalPath
 
@@ -227,7 +227,7 @@ Public Class Form2
     '============================================================================================================================
     Private Sub PictureBox1_MouseUp(sender As Object, e As MouseEventArgs) Handles PictureBox1.MouseUp
         '左ボタンが押されているか調べる
-        If e.Button <> MouseButtons.Left Then
+        If e.Button <> MouseButtons.Left Or img Is Nothing Then
             Exit Sub
         End If
         '長方形のサイズが2ピクセル未満の時は、何もしない
@@ -236,6 +236,7 @@ Public Class Form2
         End If
         PictureBox1.Refresh()
         Dim aaa() As Integer = OnPicBox1toOnImg(sPos.X, sPos.Y, ePos.X - sPos.X, ePos.Y - sPos.Y)
+        If aaa(2) < 1 Or aaa(3) < 1 Then Exit Sub
         Setpos(aaa(0), aaa(1), aaa(2), aaa(3))
         ShowPicBox2(temp_file_name, aaa(0), aaa(1), aaa(2), aaa(3))
         RedMask(aaa(0), aaa(1), aaa(2), aaa(3))
@@ -251,7 +252,7 @@ Public Class Form2
         Dim OnPicBox2 As Bitmap
 
         Dim rectCut As New Rectangle(x, y, w, h)
-        ' Clone throws if the rectangle reaches outside the bitmap.
+        ' Clone throws if the rectangle reaches outside the bitmap, so OnPicBox1toOnImg clips it.
         OnPicBox2 = bmp.Clone(rectCut, bmp.PixelFormat)
         If PictureBox2.Image IsNot Nothing Then PictureBox2.Image.Dispose()
         PictureBox2.Image = OnPicBox2
@@ -339,10 +340,12 @@ Public Class Form2
 
         ' Assigning the Double results to Integer rounds to the nearest whole pixel, with halves
         ' going to the even number, rather than truncating.
-        retdata(0) = OXSP
-        retdata(1) = OYSP
-        retdata(2) = OXEP
-        retdata(3) = OYEP
+        ' A drag that reaches into the margins beside the image is clipped to the image.
+        Dim rectOnImg As Rectangle = Rectangle.Intersect(New Rectangle(OXSP, OYSP, OXEP, OYEP), New Rectangle(0, 0, OX, OY))
+        retdata(0) = rectOnImg.X
+        retdata(1) = rectOnImg.Y
+        retdata(2) = rectOnImg.Width
+        retdata(3) = rectOnImg.Height
 
         Return retdata
     End Function
@@ -355,6 +358,8 @@ Public Class Form2
 
         Dim files As String() = Directory.GetFiles(TempPath, "*")
         Array.Sort(files)
+        ' No page was loaded (a dialog was cancelled, or the folder held no images): nothing to cut.
+        If files.Length = 0 Then Close() : Exit Sub
 
         Dim dt As DateTime = DateTime.Now
         ' The name has one-second resolution. A second run in the same second reuses the folder,

@@ -18,7 +18,9 @@ Public Class Form1Tests
                         Dim f2 = Shown(Of Form2)()
                         If f2 Is Nothing Then Return False
                         Assert.False(main.Label2.Visible)
-                        f2.Close()
+                        'with no page, a drag and Button1 cut nothing and close Form2
+                        Drag(f2.PictureBox1, New Point(100, 100), New Point(300, 200))
+                        f2.Button1.PerformClick()
                         Return True
                     End Function)
             Next

@@ -10,7 +10,7 @@ Public Class Form2Tests
     End Function
 
     'Presses a button of Form1, answers Form2's Load, drags over PictureBox1 and presses Button1;
-    'returns the folder made on the Desktop.
+    'returns the folder made on the Desktop, or Nothing.
     Function Cut(press As Func(Of Form1, Button), drags As Action(Of PictureBox), ParamArray answers As Func(Of Boolean)()) As String
         Dim main = My.Forms.Form1
         main.Show()
@@ -24,7 +24,7 @@ Public Class Form2Tests
                   End Function)
         Run(Sub() press(main).PerformClick(), steps.ToArray())
         Assert.False(Directory.Exists(main.TempPath))
-        Return Made().Except(Before).Single()
+        Return Made().Except(Before).SingleOrDefault()
     End Function
 
     'The red box and then the blue box of Page, each with a margin of 10 pixels
@@ -51,14 +51,20 @@ Public Class Form2Tests
         Dim folder = Cut(Function(main) main.Button1,
                          Sub(box)
                              DragBoxes(box)
-                             'a drag under 2 pixels, or drawn up or to the left, records no area
+                             'a drag from the margin beside the page is clipped to the page
+                             Drag(box, New Point(1, OnBox(box, 0, 90).Y), OnBox(box, 310, 260))
+                             'a drag under 2 pixels, drawn up or to the left, or wholly beside the page records no area
+                             Drag(box, New Point(1, 100), New Point(5, 200))
                              Drag(box, OnBox(box, 500, 50), OnBox(box, 500, 50) + New Size(1, 1))
                              Drag(box, OnBox(box, 390, 560), OnBox(box, 710, 290))
                              Drag(box, OnBox(box, 710, 290), OnBox(box, 390, 560))
                          End Sub,
                          OpenFile(file))
-        Assert.Equal({"000.jpg", "001.jpg", "002.jpg"}, Directory.GetFileSystemEntries(folder).Select(AddressOf Path.GetFileName).OrderBy(Function(n) n))
+        Assert.Equal({"000.jpg", "001.jpg", "002.jpg", "003.jpg"}, Directory.GetFileSystemEntries(folder).Select(AddressOf Path.GetFileName).OrderBy(Function(n) n))
         AssertAreas(Path.Combine(folder, "001.jpg"), Path.Combine(folder, "002.jpg"), Path.Combine(folder, "000.jpg"), Color.White)
+        Using m As New Bitmap(Path.Combine(folder, "003.jpg"))
+            Assert.InRange(m.Width, 306, 314)
+        End Using
     End Sub
 
     <Fact>
@@ -80,6 +86,12 @@ Public Class Form2Tests
             Dim n = String.Format("{0:D4}.jpg", i + 1)
             AssertAreas(Path.Combine(folder, "001", n), Path.Combine(folder, "002", n), Path.Combine(folder, "000", n), colours(i))
         Next
+    End Sub
+
+    <Fact>
+    Sub FolderModeWithoutPagesCutsNothing()
+        System.IO.File.WriteAllText(Path.Combine(Pages, "notes.txt"), "not a page")
+        Assert.Null(Cut(Function(main) main.Button2, AddressOf DragBoxes, OpenFolder(Pages), PressOK(), PressOK()))
     End Sub
 
     Sub Dispose() Implements IDisposable.Dispose
