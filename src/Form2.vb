@@ -123,8 +123,7 @@ Public Class Form2
 
 
             For Each tempTouan_file In tempTouan_files
-                ext = Path.GetExtension(tempTouan_file)
-                ' The comparison is case-sensitive, so ".JPG" or ".PNG" files are skipped.
+                ext = Path.GetExtension(tempTouan_file).ToLowerInvariant()
                 If ext = ".jpg" Or ext = ".png" Or ext = ".bmp" Or ext = ".gif" Then
                     ' The four-digit numbers give the temp files names that sort in reading order,
                     ' 0001, 0002 and so on.

@@ -69,20 +69,19 @@ Public Class Form2Tests
 
     <Fact>
     Sub FolderModeCutsEachAreaFromEveryPageInNameOrder()
-        Dim colours = {Color.Yellow, Color.Lime, Color.Cyan, Color.Magenta, Color.White}
-        Dim formats = {Imaging.ImageFormat.Png, Imaging.ImageFormat.Jpeg, Imaging.ImageFormat.Bmp, Imaging.ImageFormat.Gif, Imaging.ImageFormat.Png}
-        Dim names = {"a.png", "b.jpg", "c.bmp", "d.gif", "f.png"}
-        For i = 0 To 4
+        Dim colours = {Color.Yellow, Color.Lime, Color.Cyan, Color.Magenta, Color.Orange, Color.White}
+        Dim formats = {Imaging.ImageFormat.Png, Imaging.ImageFormat.Jpeg, Imaging.ImageFormat.Bmp, Imaging.ImageFormat.Gif, Imaging.ImageFormat.Jpeg, Imaging.ImageFormat.Png}
+        Dim names = {"a.png", "b.jpg", "c.bmp", "d.gif", "e.JPG", "f.png"}
+        For i = 0 To 5
             Page(colours(i)).Save(Path.Combine(Pages, names(i)), formats(i))
         Next
-        Page(Color.Orange).Save(Path.Combine(Pages, "e.JPG"), Imaging.ImageFormat.Jpeg)
         System.IO.File.WriteAllText(Path.Combine(Pages, "notes.txt"), "not a page")
 
         Dim folder = Cut(Function(main) main.Button2, AddressOf DragBoxes, OpenFolder(Pages), PressOK(), PressOK())
         For Each area In {"000", "001", "002"}
-            Assert.Equal({"0001.jpg", "0002.jpg", "0003.jpg", "0004.jpg", "0005.jpg"}, Directory.GetFiles(Path.Combine(folder, area)).Select(AddressOf Path.GetFileName).OrderBy(Function(n) n))
+            Assert.Equal({"0001.jpg", "0002.jpg", "0003.jpg", "0004.jpg", "0005.jpg", "0006.jpg"}, Directory.GetFiles(Path.Combine(folder, area)).Select(AddressOf Path.GetFileName).OrderBy(Function(n) n))
         Next
-        For i = 0 To 4
+        For i = 0 To 5
             Dim n = String.Format("{0:D4}.jpg", i + 1)
             AssertAreas(Path.Combine(folder, "001", n), Path.Combine(folder, "002", n), Path.Combine(folder, "000", n), colours(i))
         Next
