@@ -234,11 +234,11 @@ Public Class Form2
             Exit Sub
         End If
         PictureBox1.Refresh()
-        Dim aaa() As Integer = OnPicBox1toOnImg(sPos.X, sPos.Y, ePos.X - sPos.X, ePos.Y - sPos.Y)
-        If aaa(2) < 1 Or aaa(3) < 1 Then Exit Sub
-        Setpos(aaa(0), aaa(1), aaa(2), aaa(3))
-        ShowPicBox2(temp_file_name, aaa(0), aaa(1), aaa(2), aaa(3))
-        RedMask(aaa(0), aaa(1), aaa(2), aaa(3))
+        Dim areaOnImg() As Integer = OnPicBox1toOnImg(sPos.X, sPos.Y, ePos.X - sPos.X, ePos.Y - sPos.Y)
+        If areaOnImg(2) < 1 Or areaOnImg(3) < 1 Then Exit Sub
+        Setpos(areaOnImg(0), areaOnImg(1), areaOnImg(2), areaOnImg(3))
+        ShowPicBox2(temp_file_name, areaOnImg(0), areaOnImg(1), areaOnImg(2), areaOnImg(3))
+        RedMask(areaOnImg(0), areaOnImg(1), areaOnImg(2), areaOnImg(3))
         GC.Collect()
 
     End Sub
@@ -395,12 +395,12 @@ Public Class Form2
             Dim l As Integer = 0
             ' Each area gets its own folder, and the pages inside it are numbered 0001 onward in
             ' the order of files. The grayed pages in folder 000 use the same numbering.
-            For Each tmp_files In files
+            For Each tmp_file In files
                 l += 1
                 k = 1
                 Do While pos(k, 0) <> 0
                     Dim saveto = save_folder & "/" & String.Format("{0:D3}", k) & "/" & String.Format("{0:D4}", l) & ".jpg"
-                    CutOutPic(tmp_files, pos(k, 1), pos(k, 2), pos(k, 3), pos(k, 4), saveto)
+                    CutOutPic(tmp_file, pos(k, 1), pos(k, 2), pos(k, 3), pos(k, 4), saveto)
                     k += 1
                 Loop
             Next
@@ -441,8 +441,8 @@ Public Class Form2
         Dim rectSrc As New Rectangle(x, y, w, h)
         ' The destination is the same size as the source rectangle, so pixels are copied 1:1
         ' without scaling.
-        Dim rectDec As New Rectangle(0, 0, w, h)
-        canvas.DrawImage(bmp, rectDec, rectSrc, GraphicsUnit.Pixel)
+        Dim rectDest As New Rectangle(0, 0, w, h)
+        canvas.DrawImage(bmp, rectDest, rectSrc, GraphicsUnit.Pixel)
 
         '切り抜き後、保存
         newBmp.Save(saveto, System.Drawing.Imaging.ImageFormat.Jpeg)
