@@ -274,7 +274,7 @@ Public Class Form2
     Sub RedMask(ByVal x As Integer, ByVal y As Integer, ByVal w As Integer, ByVal h As Integer)
         'ユーザーが選択した切抜き部分に薄い赤色を描く
         Dim gr As Graphics = Graphics.FromImage(img)
-        Dim myBrush As Object = New SolidBrush(Color.FromArgb(32, Color.Red))
+        Dim myBrush As New SolidBrush(Color.FromArgb(32, Color.Red))
         gr.FillRectangle(myBrush, x, y, w, h)
         gr.Dispose()
         PictureBox1.Image = img
@@ -296,10 +296,9 @@ Public Class Form2
         ' The mapping is worked out from the currently shown temp file, which in folder mode is
         ' the last page. The same pixel rectangles are then cut from every page, so all pages are
         ' expected to share its size.
-        Dim OnImgfilename As String = temp_file_name
         Dim OX As Integer 'フィットさせた状態の横の長さ
         Dim OY As Integer 'フィットさせた状態の縦の長さ
-        Using OnImg As Image = Image.FromFile(OnImgfilename)
+        Using OnImg As Image = Image.FromFile(temp_file_name)
             OX = OnImg.Width
             OY = OnImg.Height
         End Using
